@@ -1,5 +1,4 @@
 Option Strict Off
-Imports System.String
 Imports JK_Bibliotekax_4.JK_Narzedzia_INI
 Imports JK_Bibliotekax_4.JK_Wywolaj_Program
 Imports JK_Bibliotekax_4.JAKO_FS_Module
