@@ -51,7 +51,7 @@ Module GenerujDokumenty
 
         Dim warunek_eksport_ref As String
         warunek_eksport_ref = ""
-        warunek_eksport_ref = warunek_eksport_ref + " (DSTrN_Fiskalna=0 or (NOT (DSTrN_FiskalnaErr <> 0 and DSTrN_Fiskalna=1))) and "
+        warunek_eksport_ref = warunek_eksport_ref + " (DSTrN_Fiskalna=0 or (DSTrN_FiskalnaErr <> 0 and DSTrN_Fiskalna=1)) and "
         ' Filtr_Detal sits between two "and" keywords, so it must be a non-empty condition or the
         ' SQL is invalid.
         warunek_eksport_ref = warunek_eksport_ref + Filtr_Detal
@@ -107,7 +107,7 @@ Module GenerujDokumenty
                             ' option equals "TAK" in any case. Otherwise it stays pending and is
                             ' printed again next cycle.
                             If _Oznaczaj_F.ToUpper = "TAK" Then
-                                JK_Bibliotekax_4.Module_JK_Tabele.Tabela_WykonajPolecenie("update CDN.DetalStanTraNag set DSTrN_Fiskalna=1 where (DSTrN_DSTrNID = " + Paragon("TrN_TrNID").ToString + ")")
+                                JK_Bibliotekax_4.Module_JK_Tabele.Tabela_WykonajPolecenie("update CDN.DetalStanTraNag set DSTrN_Fiskalna=1, DSTrN_FiskalnaErr=NULL where (DSTrN_DSTrNID = " + Paragon("TrN_TrNID").ToString + ")")
                             End If
                         End If
                     End If
@@ -130,7 +130,7 @@ Module GenerujDokumenty
                         Dim ReturnDrukuj As Boolean = JK_Drukuj_DF(Form_Fiskal.AxThermalLib1, Paragon("NrDok"), pozycjeparagonu)
                         If (ReturnDrukuj = True) Then
                             If _Oznaczaj_F.ToUpper = "TAK" Then
-                                JK_Bibliotekax_4.Module_JK_Tabele.Tabela_WykonajPolecenie("update CDN.TraNag set TrN_Fiskalna=1 where (TrN_TrNID = " + Paragon("TrN_TrNID").ToString + ")")
+                                JK_Bibliotekax_4.Module_JK_Tabele.Tabela_WykonajPolecenie("update CDN.TraNag set TrN_Fiskalna=1, TrN_FiskalnaErr=NULL where (TrN_TrNID = " + Paragon("TrN_TrNID").ToString + ")")
                             End If
                         End If
                     End If

@@ -97,10 +97,9 @@ Module JK_DF
             ' Logowanie kasjera 
             '''''''''''''''''''''''''
             If _Kasjer_Zalogowany = False Then
-                AxThermalLib1.LBLOGIN(_KASJER, _NR_KASY)
-                ' The flag belongs to the module, so login is sent only before the first receipt
-                ' of this run. The flag is set whatever LBLOGIN returns.
-                _Kasjer_Zalogowany = True
+                ' The flag belongs to the module, so once LBLOGIN has returned 0 login is not sent
+                ' again during this run.
+                If AxThermalLib1.LBLOGIN(_KASJER, _NR_KASY) = 0 Then _Kasjer_Zalogowany = True
             End If
 
             ''''''''''''''''''''''''''''''
@@ -291,11 +290,6 @@ Module JK_DF
             End If
 
 
-            ''''''''''''''''''''''''''''''''''''''''''''''''''''
-            ' zamknięcie portu transmisyjnego 
-            ''''''''''''''''''''''''''''''''''''''''''''''''''''
-            AxThermalLib1.THLClosePort()
-
         Catch ex As Exception
             '''''''''''''''''''''''''''''''''''''''''''''
             ' 02/07/2018 - Nie wszystkie wyjątki mają Stacktrace - sprawdzam
@@ -311,6 +305,12 @@ Module JK_DF
             ' by od razu reagował enterem
             '''''''''''''''''''''''''''''''''''
             GenerujDokumenty.Form_Status.Select()
+
+        Finally
+            ''''''''''''''''''''''''''''''''''''''''''''''''''''
+            ' zamknięcie portu transmisyjnego 
+            ''''''''''''''''''''''''''''''''''''''''''''''''''''
+            AxThermalLib1.THLClosePort()
 
         End Try
 

@@ -39,6 +39,12 @@ Public Class Testy
         Assert.Equal(0, Wartosc("select TrN_Fiskalna from cdn.TraNag where TrN_TrnID = 2"))
         Assert.Equal(0, Wartosc("select TrN_Fiskalna from cdn.TraNag where TrN_TrnID = 4"))
         Assert.Equal("Kojejne drukowanie za 1 sekund.", Okno().Label_kolejne.Text)
+
+        ' A fiscal document with an error value is printed again once, and its error value cleared.
+        Module_JK_Tabele.Tabela_WykonajPolecenie("update cdn.TraNag set TrN_FiskalnaErr = 5 where TrN_TrnID = 1")
+        GenerujDokumenty.Generuj_Dokumenty("")
+        GenerujDokumenty.Generuj_Dokumenty("")
+        Assert.Equal(2, Port_Linie().Count(Function(l) l = "LBTRSHDR;0;1;#Dok. PA-1/26;;"))
     End Sub
 
     <Fact>
@@ -52,6 +58,11 @@ Public Class Testy
         GenerujDokumenty.Generuj_Dokumenty("")
         Assert.Contains("LBTRSLN;1;0;0;Sok;2.0000;C;3.50;7.00;0;", Port_Linie())
         Assert.Equal(1, Wartosc(sql))
+
+        ' Already fiscal and with no error value: not printed again.
+        Module_JK_Tabele.Tabela_WykonajPolecenie("update cdn.DetalStanTraNag set DSTrN_FiskalnaErr = 0")
+        GenerujDokumenty.Generuj_Dokumenty("")
+        Assert.Equal(1, Port_Linie().Count(Function(l) l.StartsWith("LBTRSLN;1;0;0;Sok")))
     End Sub
 
     <Fact>
@@ -101,6 +112,10 @@ Public Class Testy
         Assert.Contains("16 - błędna nazwa (pusta lub za długa)", JK_Module1._Bledy_Ostatni_Komunikat)
         Assert.Equal(1, Port_Linie().Count(Function(l) l.StartsWith("LBTRSLN")))
         Assert.DoesNotContain(Port_Linie(), Function(l) l.StartsWith("LBTREXIT"))
+
+        ' An element of another type throws after the port is opened: the port is closed all the same.
+        Assert.False(JK_Drukuj_DF(Okno().AxThermalLib1, "FS-7/26", New ArrayList From {"Chleb"}))
+        Assert.Equal("THLClosePort", Port_Linie().Last())
     End Sub
 
     <Fact>

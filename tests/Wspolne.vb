@@ -22,7 +22,7 @@ Module Wspolne
             klucz.SetValue("Port COM", Port)
             klucz.SetValue("Ścieżka do plików LOG", Folder)
         End Using
-        Module_JK_Tabele.Tabela_WykonajPolecenie("update cdn.TraNag set TrN_Fiskalna = case when TrN_TrnID = 3 then 1 else 0 end; update cdn.DetalStanTraNag set DSTrN_Fiskalna = 0")
+        Module_JK_Tabele.Tabela_WykonajPolecenie("update cdn.TraNag set TrN_Fiskalna = case when TrN_TrnID = 3 then 1 else 0 end, TrN_FiskalnaErr = null; update cdn.DetalStanTraNag set DSTrN_Fiskalna = 0, DSTrN_FiskalnaErr = null")
         Module_JK_Licencja._Licencja_WersjaNr = 0
         GenerujDokumenty.Form_Status.Close()
         Global.JK_Fiskalizator_POSNET.My.MyProject.Forms.Form_Fiskal = Nothing

@@ -40,9 +40,11 @@ Namespace AxTHERMALLIBLib
             _port = Nothing
         End Sub
 
-        Public Sub LBLOGIN(ByVal kasjer As String, ByVal nr_kasy As String)
+        Public Function LBLOGIN(ByVal kasjer As String, ByVal nr_kasy As String) As Integer
+            If _port Is Nothing Then Return -10
             Zapisz("LBLOGIN", kasjer, nr_kasy)
-        End Sub
+            Return 0
+        End Function
 
         Public Function LBTRSHDR(ByVal pl As Integer, ByVal pn As Integer, ByVal linia1 As String, ByVal linia2 As String, ByVal linia3 As String) As Integer
             If _port Is Nothing Then Return -10
