@@ -85,9 +85,9 @@ Module GenerujDokumenty
                 Dim pozycjeparagonu As ArrayList = New ArrayList()
                 If Paragon("TrN_MagZrdId") = -1 Then
                     'Fiskalizacja tranagref
-                    Dim tabelkatrenag As DataTable = JK_Bibliotekax_4.Module_JK_Tabele.Tabela_WykonajPolecenie_ExecuteReader("select * from cdn.DetalStanTraElem where DSTrE_DSTrNId = " & Paragon("TrN_TrnID"), False)
-                    If tabelkatrenag.Rows.Count > 0 Then
-                        For Each pozycja As DataRow In tabelkatrenag.Rows
+                    Dim tabelka_pozycji As DataTable = JK_Bibliotekax_4.Module_JK_Tabele.Tabela_WykonajPolecenie_ExecuteReader("select * from cdn.DetalStanTraElem where DSTrE_DSTrNId = " & Paragon("TrN_TrnID"), False)
+                    If tabelka_pozycji.Rows.Count > 0 Then
+                        For Each pozycja As DataRow In tabelka_pozycji.Rows
                             Dim Pozycja_Fiskal As _Pozycja = New _Pozycja()
                             Pozycja_Fiskal.Nazwa_Towaru = pozycja("DSTrE_TwrNazwa").ToString()
                             Pozycja_Fiskal.Ilosc = pozycja("DSTrE_Ilosc")
@@ -112,9 +112,9 @@ Module GenerujDokumenty
                         End If
                     End If
                 Else
-                    Dim tabelkatranag As DataTable = JK_Bibliotekax_4.Module_JK_Tabele.Tabela_WykonajPolecenie_ExecuteReader("select * from cdn.traelem where tre_trnid = " & Paragon("TrN_TrnID"), False)
-                    If tabelkatranag.Rows.Count > 0 Then
-                        For Each pozycja As DataRow In tabelkatranag.Rows
+                    Dim tabelka_pozycji As DataTable = JK_Bibliotekax_4.Module_JK_Tabele.Tabela_WykonajPolecenie_ExecuteReader("select * from cdn.traelem where tre_trnid = " & Paragon("TrN_TrnID"), False)
+                    If tabelka_pozycji.Rows.Count > 0 Then
+                        For Each pozycja As DataRow In tabelka_pozycji.Rows
                             Dim Pozycja_Fiskal As _Pozycja = New _Pozycja()
                             Pozycja_Fiskal.Nazwa_Towaru = pozycja(_Pole_Towaru).ToString()
                             ' Falls back to TrE_IloscJMKW when TrE_IloscJM is zero. IIf evaluates
