@@ -205,7 +205,6 @@ Module JK_DF
                     Wartosc = Math.Round(Cena * pozycja.Ilosc, 2, MidpointRounding.AwayFromZero)
 
                     ' This text reaches the operator only through the LBTRSLN error message.
-                    _wyliczenie = ""
                     _wyliczenie = "Bez przeliczania wartości - pozycja wprowadzona od BRUTTO."
 
                     '''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
