@@ -58,7 +58,7 @@ Module GenerujDokumenty
         warunek_eksport_ref = warunek_eksport_ref + "  and DSTrN_DataDok>='" + JK_Rejestry.Rejestr_Odczytaj("Dokumenty od dnia (yyyy-mm-dd)").ToString.Trim + "' "
 
 
-        Dim Lista_Paragonow As DataTable = New DataTable
+        Dim Lista_Paragonow As DataTable
         Dim WK As DataTable = JK_Bibliotekax_4.Module_JK_Tabele.Tabela_Select("(" + _Drukuj_Dokument_SQL + ") as NrDok, TrN_TrnID,TrN_NumerPelny, (case when TrN_Fiskalna=1 then 'F' else ' ' end + ' ' + case when (NOT (CDN.TraNag.TrN_FiskalnaErr IS NULL)) then '#' else ' ' end + '   ' + ISNULL(CDN.TraNag.TrN_StatusString, '')) as TrN_StatusString, TrN_DataDok, TrN_MagZrdId, TrN_RazemBrutto , CDN.Magazyny.Mag_Symbol ", "CDN.TraNag INNER JOIN CDN.Magazyny ON CDN.TraNag.TrN_MagZrdId = CDN.Magazyny.Mag_MagId", warunek_eksport)
         ' The copy gives the list the TraNag column layout. The detail query below aliases its
         ' columns to these names so ImportRow can match them.
